@@ -8,6 +8,11 @@ Module Module1
 
 #Region "API Declarations for RDP"
 
+    Public Enum WTS_INFO_CLASS
+        WTSUserName = 5
+        WTSDomainName = 7
+    End Enum
+
     <DllImport("wtsapi32.dll", EntryPoint:="WTSSendMessage", SetLastError:=True)> _
     Public Function WTSSendMessage(ByVal hServer As IntPtr, _
     ByVal SessionId As Integer, _

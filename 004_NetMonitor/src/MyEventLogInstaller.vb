@@ -12,7 +12,9 @@ Imports System.Configuration.Install
 
     Private Sub AfterInstallEventHandler(ByVal sender As Object, ByVal e As InstallEventArgs) Handles Me.AfterInstall
         Dim failureProcess As New System.Diagnostics.Process()
-        Dim path As String = My.Application.Info.DirectoryPath
+        ' The service's own folder, where failure.exe lies beside NetMonitor.exe (under installutil,
+        ' My.Application.Info.DirectoryPath is installutil's folder).
+        Dim path As String = System.IO.Path.GetDirectoryName(Me.GetType().Assembly.Location)
         Try
             Dim serviceName As String = "NetMonitor"
             Dim shortName As String = "Network_Monitor"

@@ -1,0 +1,75 @@
+' Helpers shared by the tests: where the repository and the built programs are, and how to run one
+' of them under Mono with the environment that the README's start commands set.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Module TestEnvironment
+
+    Public ReadOnly Property RepoRoot As String
+        Get
+            Dim folder As String = AppDomain.CurrentDomain.BaseDirectory
+            Do Until File.Exists(Path.Combine(folder, "GprsOnline.slnx"))
+                folder = Path.GetDirectoryName(folder)
+            Loop
+            Return folder
+        End Get
+    End Property
+
+    Private eventLogFolder As String
+
+    ''' <summary>
+    ''' Points this test run (and the programs it starts) at a fresh file-backed event log, shared by
+    ''' all parts, so that entries from earlier runs or tries are not counted.
+    ''' </summary>
+    Public Sub UseTestEventLog()
+        If eventLogFolder Is Nothing Then
+            eventLogFolder = Path.Combine(Path.GetTempPath(), "gprs-test-eventlog-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(eventLogFolder)
+            System.Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & eventLogFolder)
+            System.Environment.SetEnvironmentVariable("MONO_IOMAP", "all")
+        End If
+    End Sub
+
+    Public Function BuiltProgram(ByVal project As String, ByVal program As String) As String
+        Return Path.Combine(RepoRoot, project, "bin", "Debug", "net48", program)
+    End Function
+
+    ''' <summary>Runs a program under mono and returns its exit code and standard output.</summary>
+    Public Function RunMono(ByVal program As String, ByVal arguments As String, Optional ByVal environment As Dictionary(Of String, String) = Nothing, Optional ByVal folder As String = Nothing) As (ExitCode As Integer, Output As String)
+        Dim start As New ProcessStartInfo("mono", """" & program & """ " & arguments)
+        start.UseShellExecute = False
+        start.RedirectStandardOutput = True
+        start.WorkingDirectory = If(folder, Path.GetDirectoryName(program))
+        If environment IsNot Nothing Then
+            For Each pair In environment
+                start.EnvironmentVariables(pair.Key) = pair.Value
+            Next
+        End If
+        Using running As Process = Process.Start(start)
+            Dim output As String = running.StandardOutput.ReadToEnd()
+            running.WaitForExit()
+            Return (running.ExitCode, output)
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Makes the names that the programs probe (www.google.com, www.yahoo.com) resolve to this
+    ''' machine, so that they see themselves online; disposing restores /etc/hosts.
+    ''' </summary>
+    Public Function Online() As IDisposable
+        Return New HostsMapping()
+    End Function
+
+    Private Class HostsMapping
+        Implements IDisposable
+        Private ReadOnly saved As String = File.ReadAllText("/etc/hosts")
+
+        Public Sub New()
+            File.AppendAllText("/etc/hosts", vbLf & "127.0.0.1 www.google.com www.yahoo.com" & vbLf)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            File.WriteAllText("/etc/hosts", saved)
+        End Sub
+    End Class
+
+End Module

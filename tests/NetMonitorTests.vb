@@ -3,7 +3,7 @@
 Public Class NetMonitorTests
 
     Public Sub New()
-        UseTestEventLog()
+        UseFreshEventLog()
     End Sub
 
     Private ReadOnly Property ServiceFolder As String

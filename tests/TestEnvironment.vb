@@ -14,19 +14,23 @@ Module TestEnvironment
         End Get
     End Property
 
-    Private eventLogFolder As String
-
     ''' <summary>
-    ''' Points this test run (and the programs it starts) at a fresh file-backed event log, shared by
-    ''' all parts, so that entries from earlier runs or tries are not counted.
+    ''' Points the test (and the programs it starts) at a fresh file-backed event log, shared by all
+    ''' parts, so that entries from other tests, runs or tries are not counted.
     ''' </summary>
-    Public Sub UseTestEventLog()
-        If eventLogFolder Is Nothing Then
-            eventLogFolder = Path.Combine(Path.GetTempPath(), "gprs-test-eventlog-" & Guid.NewGuid().ToString("N"))
-            Directory.CreateDirectory(eventLogFolder)
-            System.Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & eventLogFolder)
-            System.Environment.SetEnvironmentVariable("MONO_IOMAP", "all")
-        End If
+    Public Sub UseFreshEventLog()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "gprs-test-eventlog-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        System.Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & folder)
+        System.Environment.SetEnvironmentVariable("MONO_IOMAP", "all")
+    End Sub
+
+    ''' <summary>Makes a session with the dial-up stand-in: connect, then disconnect after a while.</summary>
+    Public Sub MakeSession(ByVal seconds As Integer)
+        Dim dialUp As String = BuiltProgram("stubs/dialup", "dialup.exe")
+        Assert.Equal(0, RunMono(dialUp, "connect").ExitCode)
+        Threading.Thread.Sleep(seconds * 1000)
+        Assert.Equal(0, RunMono(dialUp, "disconnect").ExitCode)
     End Sub
 
     Public Function BuiltProgram(ByVal project As String, ByVal program As String) As String

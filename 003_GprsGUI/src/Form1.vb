@@ -208,7 +208,7 @@ Public Class Form1
         Try
             If myLogEntryCollection.Count > 0 Then
                 ' Setting Value outside MinDate..MaxDate throws, which lands in the handler below.
-                Me.DatePicker.MinDate = myLogEntryCollection(0).TimeWritten
+                Me.DatePicker.MinDate = myLogEntryCollection(0).TimeWritten.Date
                 minDate = myLogEntryCollection(0).TimeWritten
             Else
                 Me.DatePicker.MinDate = minDate

@@ -1,0 +1,158 @@
+' 003_GprsGUI: the GPRS Online Log window, shown as the program shows it (under Xvfb), over sessions
+' written by the dial-up stand-in and traffic entries as the Network Monitor writes them.
+Imports System.Windows.Forms
+Imports GprsGUI
+
+Public Class GprsGUITests
+
+    Public Sub New()
+        UseFreshEventLog()
+        Dim ipconfig As String = Path.GetDirectoryName(BuiltProgram("stubs/ipconfig", "ipconfig.exe"))
+        System.Environment.SetEnvironmentVariable("PATH", ipconfig & ":" & System.Environment.GetEnvironmentVariable("PATH"))
+        GprsGUI.My.MySettings.Default.Reset()
+    End Sub
+
+    ''' <summary>Shows a new Form1 on a UI thread of its own, runs the check, and closes it.</summary>
+    Private Shared Sub WithForm(ByVal check As Action(Of Form1))
+        Dim failure As Exception = Nothing
+        Dim ui As New Threading.Thread(
+            Sub()
+                Try
+                    Using form As New Form1()
+                        form.Show()
+                        Application.DoEvents()
+                        check(form)
+                        form.Close()
+                    End Using
+                Catch ex As Exception
+                    failure = ex
+                End Try
+            End Sub)
+        ui.SetApartmentState(Threading.ApartmentState.STA)
+        ui.Start()
+        ui.Join()
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+
+    Private Shared Function Invoke(ByVal form As Form1, ByVal name As String, ParamArray args() As Object) As Object
+        Return GetType(Form1).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, args)
+    End Function
+
+    Private Shared Function SessionSeconds() As Long
+        Dim entries = New EventLog("System").Entries.Cast(Of EventLogEntry)().ToList()
+        Dim total As Long = 0
+        For index As Integer = 0 To entries.Count - 2 Step 2
+            total += DateDiff(DateInterval.Second, entries(index).TimeWritten, entries(index + 1).TimeWritten)
+        Next
+        Return total
+    End Function
+
+    <Fact>
+    Public Sub TimeListsTodaysSessionsAndTheirTotal()
+        MakeSession(2)
+        MakeSession(1)
+        WithForm(
+            Sub(form)
+                form.TodayRadioButton.Checked = True
+                form.RunButton.PerformClick()
+                Assert.Equal(2, form.ListView1.Items.Count)
+                Assert.Equal("Total online usage for today " & Now.ToLongDateString & " is " &
+                             TimeSpan.FromSeconds(SessionSeconds()).ToString().PadLeft(9) & " seconds", form.Label1.Text)
+
+                ' A column click sorts on the hidden date column: oldest first, where the scan
+                ' listed the newest first.
+                Dim newest As String = form.ListView1.Items(0).SubItems(4).Text
+                GetType(ListView).GetMethod("OnColumnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.ListView1, {New ColumnClickEventArgs(1)})
+                Assert.Equal(SortOrder.Ascending, form.ListView1.Sorting)
+                Assert.Equal(newest, form.ListView1.Items(1).SubItems(4).Text)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DataSumsTheTrafficOfOneAdapterOrOfAll()
+        MakeSession(0)
+        EventLog.CreateEventSource("Network", "Internet Explorer")
+        For Each figures In {"(Adapter: ppp0). Download = 1.500 Mb, Upload = 0.500 Mb.",
+                             "(Adapter: eth1). Download = 3.250 Mb, Upload = 0.750 Mb.",
+                             "(Adapter: ppp0). Download = 2.000 Mb, Upload = 1.000 Mb."}
+            EventLog.WriteEntry("Network", "Session from: " & Now.ToString("G") & " " & figures, EventLogEntryType.Information, 300)
+        Next
+        WithForm(
+            Sub(form)
+                form.ComboBox1.Text = "ppp0"
+                form.dataButton.PerformClick()
+                Assert.Equal("Total data sent/received is 5 Mb.", form.Label2.Text)
+                form.ComboBox1.Text = "*"
+                form.dataButton.PerformClick()
+                Assert.Equal("Total data sent/received is 9 Mb.", form.Label2.Text)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AdjustTakesHoursAndMinutesAndRefusesOtherText()
+        MakeSession(0)
+        WithForm(
+            Sub(form)
+                form.TextBox1.Text = "1h30"
+                form.ValidateChildren()
+                Assert.Equal("Adding  01:30:00 hours to total.", form.Label2.Text)
+                Assert.Equal("", form.ErrorProvider1.GetError(form.TextBox1))
+
+                form.TextBox1.Text = "-0h45"
+                form.ValidateChildren()
+                Assert.Equal("Subtracting  00:45:00 minutes from total.", form.Label2.Text)
+
+                form.TextBox1.Text = "abc"
+                form.ValidateChildren()
+                Assert.Equal("Invalid time format: use <hours>h<minutes>", form.ErrorProvider1.GetError(form.TextBox1))
+
+                form.ClearAdjustToolStripMenuItem1.PerformClick()
+                Assert.Equal("", form.TextBox1.Text)
+                Assert.Equal("", form.ErrorProvider1.GetError(form.TextBox1))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AccountTermRefusesOutOfRangeAndKeepsAValidTerm()
+        MakeSession(0)
+        WithForm(
+            Sub(form)
+                Dim enter = Sub(term As String)
+                                form.AccountToolStripMenuItem.ShowDropDown()
+                                Dim host = form.AccountToolStripMenuItem.DropDownItems.OfType(Of ToolStripControlHost)().Single()
+                                CType(host.Control, UserControl1).UCaccountBox.Text = term
+                                form.AccountToolStripMenuItem.HideDropDown()
+                            End Sub
+                enter("3")
+                Assert.Equal("Enter a number from 7 to 365.", form.Label4.Text)
+                enter("x")
+                Assert.Equal("Enter an integer or leave blank.", form.Label4.Text)
+                enter("30")
+                Assert.Equal("", form.Label4.Text)
+                Assert.Equal("30", GprsGUI.My.MySettings.Default.MyAccount)
+                enter("")
+                Assert.Equal("", GprsGUI.My.MySettings.Default.MyAccount)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub IntervalAndCreditRules()
+        MakeSession(0)
+        WithForm(
+            Sub(form)
+                Assert.Equal(" 00:00:59 seconds", Invoke(form, "Interval", 59L))
+                Assert.Equal(" 00:01:30 minutes", Invoke(form, "Interval", 90L))
+                Assert.Equal(" 01:00:00 hours", Invoke(form, "Interval", 3600L))
+                Assert.Equal("26:03:04 hours", Invoke(form, "Interval", 93784L))
+
+                Dim today As Date = Now.Date
+                Assert.Equal("CURRENT", Invoke(form, "CreditMsg", 30, today))
+                Assert.Equal("(30 days) will expire today", Invoke(form, "CreditMsg", 30, today.AddDays(-30)))
+                Assert.Equal("(30 days) will expire tomorrow", Invoke(form, "CreditMsg", -30, today.AddDays(-29)))
+                Assert.Equal("(30 days) expired yesterday", Invoke(form, "CreditMsg", 30, today.AddDays(-31)))
+                Assert.Equal("(30 days) will expire on " & today.AddDays(5).ToShortDateString, Invoke(form, "CreditMsg", 30, today.AddDays(-25)))
+                Assert.Equal("(30 days) expired on " & today.AddDays(-3).ToShortDateString, Invoke(form, "CreditMsg", 30, today.AddDays(-33)))
+            End Sub)
+    End Sub
+
+End Class

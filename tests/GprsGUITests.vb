@@ -65,6 +65,63 @@ Public Class GprsGUITests
                 GetType(ListView).GetMethod("OnColumnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.ListView1, {New ColumnClickEventArgs(1)})
                 Assert.Equal(SortOrder.Ascending, form.ListView1.Sorting)
                 Assert.Equal(newest, form.ListView1.Items(1).SubItems(4).Text)
+
+                ' The right-click menu: 13 information items and two separators.
+                form.ContextMenuStrip1.Show(form, New Drawing.Point(10, 10))
+                Dim items = form.ContextMenuStrip1.Items.OfType(Of ToolStripMenuItem)().ToList()
+                form.ContextMenuStrip1.Close()
+                Assert.Equal(13, items.Count)
+                Assert.Equal(15, form.ContextMenuStrip1.Items.Count)
+                Assert.Equal("2", items.Single(Function(item) item.Text = "Sessions:").ShortcutKeyDisplayString)
+                Assert.Equal("Disconnected", items.Single(Function(item) item.Text = "Status:").ShortcutKeyDisplayString)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TimerFollowsTheOpenSessionUntilOffline()
+        MakeSession(0)
+        RunMono(BuiltProgram("stubs/dialup", "dialup.exe"), "connect")
+        Dim tick = Sub(form As Form1) GetType(Timer).GetMethod("OnTick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.Timer1, {EventArgs.Empty})
+        WithForm(
+            Sub(form)
+                Using Online()
+                    form.TodayRadioButton.Checked = True
+                    form.RunButton.PerformClick()
+                    Assert.Equal("(Online)", form.ListView1.Items(0).SubItems(2).Text)
+                    Threading.Thread.Sleep(1500)
+                    Dim before As String = form.ListView1.Items(0).SubItems(3).Text
+                    tick(form)
+                    Assert.True(form.Timer1.Enabled)
+                    Assert.Equal("(Online)", form.ListView1.Items(0).SubItems(2).Text)
+                    Assert.NotEqual(before, form.ListView1.Items(0).SubItems(3).Text)
+                End Using
+                tick(form)
+                Assert.False(form.Timer1.Enabled)
+                Assert.NotEqual("(Online)", form.ListView1.Items(0).SubItems(2).Text)
+                Assert.StartsWith("Offline status (or no SIM device) detected", form.Label4.Text)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsAreKeptBetweenRuns()
+        MakeSession(0)
+        WithForm(
+            Sub(form)
+                form.TopMostCheckBox.Checked = True
+                form.VbCheckBox.Checked = True
+                form.TextBox1.Text = "2h30"
+                form.ValidateChildren()
+                form.ExitToolStripMenuItem.PerformClick()
+            End Sub)
+        ' What the program does on shutdown (SaveMySettingsOnExit); the next run reads them back.
+        GprsGUI.My.MySettings.Default.Save()
+        GprsGUI.My.MySettings.Default.Reload()
+        WithForm(
+            Sub(form)
+                Assert.True(form.TopMostCheckBox.Checked)
+                Assert.True(form.VbCheckBox.Checked)
+                Assert.Equal("2h30", form.TextBox1.Text)
+                Assert.Equal("Adding  02:30:00 hours to total.", form.Label2.Text)
             End Sub)
     End Sub
 

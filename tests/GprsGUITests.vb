@@ -128,12 +128,7 @@ Public Class GprsGUITests
     <Fact>
     Public Sub DataSumsTheTrafficOfOneAdapterOrOfAll()
         MakeSession(0)
-        EventLog.CreateEventSource("Network", "Internet Explorer")
-        For Each figures In {"(Adapter: ppp0). Download = 1.500 Mb, Upload = 0.500 Mb.",
-                             "(Adapter: eth1). Download = 3.250 Mb, Upload = 0.750 Mb.",
-                             "(Adapter: ppp0). Download = 2.000 Mb, Upload = 1.000 Mb."}
-            EventLog.WriteEntry("Network", "Session from: " & Now.ToString("G") & " " & figures, EventLogEntryType.Information, 300)
-        Next
+        WriteTraffic()
         WithForm(
             Sub(form)
                 form.ComboBox1.Text = "ppp0"

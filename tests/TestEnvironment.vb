@@ -33,6 +33,19 @@ Module TestEnvironment
         Assert.Equal(0, RunMono(dialUp, "disconnect").ExitCode)
     End Sub
 
+    ''' <summary>
+    ''' Writes traffic entries as the Network Monitor service does (event 300 from source "Network"
+    ''' in the "Internet Explorer" log): ppp0 has 5 Mb in all, eth1 4 Mb.
+    ''' </summary>
+    Public Sub WriteTraffic()
+        EventLog.CreateEventSource("Network", "Internet Explorer")
+        For Each figures In {"(Adapter: ppp0). Download = 1.500 Mb, Upload = 0.500 Mb.",
+                             "(Adapter: eth1). Download = 3.250 Mb, Upload = 0.750 Mb.",
+                             "(Adapter: ppp0). Download = 2.000 Mb, Upload = 1.000 Mb."}
+            EventLog.WriteEntry("Network", "Session from: " & Now.ToString("G") & " " & figures, EventLogEntryType.Information, 300)
+        Next
+    End Sub
+
     Public Function BuiltProgram(ByVal project As String, ByVal program As String) As String
         Return Path.Combine(RepoRoot, project, "bin", "Debug", "net48", program)
     End Function

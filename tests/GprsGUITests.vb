@@ -188,6 +188,21 @@ Public Class GprsGUITests
     End Sub
 
     <Fact>
+    Public Sub HelpAboutShowsTheProductAndVersion()
+        MakeSession(0)
+        WithForm(
+            Sub(form)
+                form.AboutToolStripMenuItem.PerformClick()
+                Dim about = Application.OpenForms.OfType(Of AboutBox1)().Single()
+                Assert.Equal("About GPRS Online Log", about.Text)
+                Assert.Equal("GPRS Online Log", about.LabelProductName.Text)
+                Assert.Equal("Version " & GetType(Form1).Assembly.GetName().Version.ToString(), about.LabelVersion.Text)
+                about.OKButton.PerformClick()
+                Assert.Empty(Application.OpenForms.OfType(Of AboutBox1)())
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub IntervalAndCreditRules()
         MakeSession(0)
         WithForm(

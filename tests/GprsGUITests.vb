@@ -38,15 +38,6 @@ Public Class GprsGUITests
         Return GetType(Form1).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, args)
     End Function
 
-    Private Shared Function SessionSeconds() As Long
-        Dim entries = New EventLog("System").Entries.Cast(Of EventLogEntry)().ToList()
-        Dim total As Long = 0
-        For index As Integer = 0 To entries.Count - 2 Step 2
-            total += DateDiff(DateInterval.Second, entries(index).TimeWritten, entries(index + 1).TimeWritten)
-        Next
-        Return total
-    End Function
-
     <Fact>
     Public Sub TimeListsTodaysSessionsAndTheirTotal()
         MakeSession(2)

@@ -15,15 +15,11 @@ Public Class GprsOnlineTests
     Public Sub TodayCountsTheSessionsAndTheirTotal()
         MakeSession(2)
         MakeSession(1)
-        Dim entries = New EventLog("System").Entries.Cast(Of EventLogEntry)().ToList()
-        Dim seconds As Long = DateDiff(DateInterval.Second, entries(0).TimeWritten, entries(1).TimeWritten) +
-                              DateDiff(DateInterval.Second, entries(2).TimeWritten, entries(3).TimeWritten)
-
         Dim result = GetGprsOnline("-Today")
         Assert.Equal(0, result.ExitCode)
         Assert.Contains("VERBOSE: A total of 2 online sessions extracted from the System Event Log.", result.Output)
         Assert.Contains("Total online usage for today " & Format(Now, "D") & " is " &
-                        TimeSpan.FromSeconds(seconds).ToString() & " seconds (0 Mb).", result.Output)
+                        TimeSpan.FromSeconds(SessionSeconds()).ToString() & " seconds (0 Mb).", result.Output)
     End Sub
 
     <Fact>

@@ -33,6 +33,16 @@ Module TestEnvironment
         Assert.Equal(0, RunMono(dialUp, "disconnect").ExitCode)
     End Sub
 
+    ''' <summary>The seconds online of the sessions in the System log (connect, disconnect pairs).</summary>
+    Public Function SessionSeconds() As Long
+        Dim entries = New EventLog("System").Entries.Cast(Of EventLogEntry)().ToList()
+        Dim total As Long = 0
+        For index As Integer = 0 To entries.Count - 2 Step 2
+            total += DateDiff(DateInterval.Second, entries(index).TimeWritten, entries(index + 1).TimeWritten)
+        Next
+        Return total
+    End Function
+
     ''' <summary>
     ''' Writes traffic entries as the Network Monitor service does (event 300 from source "Network"
     ''' in the "Internet Explorer" log): ppp0 has 5 Mb in all, eth1 4 Mb.

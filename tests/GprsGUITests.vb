@@ -160,10 +160,20 @@ Public Class GprsGUITests
         MakeSession(0)
         WithForm(
             Sub(form)
+                ' Types the term into the open drop-down's box as Windows Forms delivers each key:
+                ' WM_KEYDOWN through the box's PreProcessMessage and, when no shortcut takes it,
+                ' WM_CHAR to the box. Backspaces first clear what the box holds.
+                Dim wndProc = GetType(TextBox).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                 Dim enter = Sub(term As String)
                                 form.AccountToolStripMenuItem.ShowDropDown()
                                 Dim host = form.AccountToolStripMenuItem.DropDownItems.OfType(Of ToolStripControlHost)().Single()
-                                CType(host.Control, UserControl1).UCaccountBox.Text = term
+                                Dim box As TextBox = CType(host.Control, UserControl1).UCaccountBox
+                                For Each key As Char In New String(ChrW(8), box.TextLength) & term
+                                    If Not box.PreProcessMessage(Message.Create(box.Handle, &H100, New IntPtr(AscW(Char.ToUpper(key))), IntPtr.Zero)) Then
+                                        wndProc.Invoke(box, {Message.Create(box.Handle, &H102, New IntPtr(AscW(key)), IntPtr.Zero)})
+                                    End If
+                                Next
+                                Assert.Equal(term, box.Text)
                                 form.AccountToolStripMenuItem.HideDropDown()
                             End Sub
                 enter("3")
@@ -173,6 +183,9 @@ Public Class GprsGUITests
                 enter("30")
                 Assert.Equal("", form.Label4.Text)
                 Assert.Equal("30", GprsGUI.My.MySettings.Default.MyAccount)
+                form.ContextMenuStrip1.Show(form, New Drawing.Point(10, 10))
+                form.ContextMenuStrip1.Close()
+                Assert.Equal("30", form.ContextMenuStrip1.Items.OfType(Of ToolStripMenuItem)().Single(Function(item) item.Text = "Account Term:").ShortcutKeyDisplayString)
                 enter("")
                 Assert.Equal("", GprsGUI.My.MySettings.Default.MyAccount)
             End Sub)

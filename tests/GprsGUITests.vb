@@ -162,13 +162,15 @@ Public Class GprsGUITests
             Sub(form)
                 ' Types the term into the open drop-down's box as Windows Forms delivers each key:
                 ' WM_KEYDOWN through the box's PreProcessMessage and, when no shortcut takes it,
-                ' WM_CHAR to the box. Backspaces first clear what the box holds.
+                ' WM_CHAR to the box. A backspace first clears what the box holds, selected.
                 Dim wndProc = GetType(TextBox).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                 Dim enter = Sub(term As String)
                                 form.AccountToolStripMenuItem.ShowDropDown()
                                 Dim host = form.AccountToolStripMenuItem.DropDownItems.OfType(Of ToolStripControlHost)().Single()
+                                Assert.Same(form.AccountToolStripMenuItem.DropDown, host.Control.Parent)
                                 Dim box As TextBox = CType(host.Control, UserControl1).UCaccountBox
-                                For Each key As Char In New String(ChrW(8), box.TextLength) & term
+                                box.SelectAll()
+                                For Each key As Char In ChrW(8) & term
                                     If Not box.PreProcessMessage(Message.Create(box.Handle, &H100, New IntPtr(AscW(Char.ToUpper(key))), IntPtr.Zero)) Then
                                         wndProc.Invoke(box, {Message.Create(box.Handle, &H102, New IntPtr(AscW(key)), IntPtr.Zero)})
                                     End If

@@ -680,6 +680,9 @@ Public Class Form1
         AccountToolStripMenuItem.DropDownItems.Add(" New Term", Credit)
         AccountToolStripMenuItem.DropDownItems.Add(("-"))
         AccountToolStripMenuItem.DropDownItems.Add(MyHost)
+        ' Mono's Clear takes MyUC out of the drop-down but leaves MyHost's parent set, so the Add
+        ' above doesn't bring it back.
+        If MyUC.Parent Is Nothing Then AccountToolStripMenuItem.DropDown.Controls.Add(MyUC)
         AccountToolStripMenuItem.DropDown.BackColor = Color.Wheat
     End Sub
 

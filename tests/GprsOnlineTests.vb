@@ -29,6 +29,9 @@ Public Class GprsOnlineTests
         Dim output As String = GetGprsOnline("-Today -Adapter ppp0").Output
         Assert.Contains("VERBOSE: Session data: Download = 3.500 Mb, Upload = 1.500 Mb (Adapter: ppp0)", output)
         Assert.Contains(" (5 Mb).", output)
+        Dim everyAdapter As String = GetGprsOnline("-Today").Output
+        Assert.Contains("VERBOSE: Session data: Download = 6.750 Mb, Upload = 2.250 Mb (All Adapters)", everyAdapter)
+        Assert.Contains(" (9 Mb).", everyAdapter)
     End Sub
 
     <Fact>

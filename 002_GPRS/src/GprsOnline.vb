@@ -545,9 +545,9 @@ Public Class GprsOnline
 
                         If nEntry.InstanceId = "300" AndAlso nEntry.Source = "Network" Then
 
-                            ' "*" accepts any adapter. Any other value is matched literally,
-                            ' because it is escaped, and without regard to case after "Adapter: ".
-                            If _network = "*" Then
+                            ' "*", or no -Network at all (""), accepts any adapter. Any other value is
+                            ' matched literally, because it is escaped, and without regard to case after "Adapter: ".
+                            If _network = "*" OrElse _network = "" Then
                                 ' Each volume is digits, a separator, then digits, with an
                                 ' optional leading group, for example "12.345" or "1,234.567". The
                                 ' first "= value" is taken as download, the second as upload.

@@ -13,6 +13,9 @@ Public Class GprsOnlineTests
 
     <Fact>
     Public Sub TodayCountsTheSessionsAndTheirTotal()
+        EventLog.CreateEventSource("RemoteAccess", "System")
+        Assert.Contains("(There are no events indicated in the System Event Log)", GetGprsOnline("-Today").Output)
+
         MakeSession(2)
         MakeSession(1)
         Dim result = GetGprsOnline("-Today")

@@ -369,7 +369,8 @@ Public Class GprsOnline
                 Dim mSetting As String = CreditMsg(_account, parsedDate)
 
                 If mSetting <> "CURRENT" Then
-                    Dim AccountExpiry As New System.Windows.Forms.NotifyIcon
+                    ' The field's icon, so that cleanup hides and disposes it.
+                    Dim AccountExpiry As System.Windows.Forms.NotifyIcon = objNotifyIcon
                     AccountExpiry.Text = "GPRS: Credit " & mSetting
                     AccountExpiry.Icon = My.Resources.exclamation
                     AccountExpiry.BalloonTipIcon = ToolTipIcon.Info
@@ -461,7 +462,7 @@ Public Class GprsOnline
             Dim hTotal As Integer = hEventCollection.Count
             Dim sPrevious As String = "BLANK"
 
-            WriteDebug(usingLog & " Event records available from - " & hEventCollection(0).TimeWritten)
+            If hTotal > 0 Then WriteDebug(usingLog & " Event records available from - " & hEventCollection(0).TimeWritten)
             WriteDebug("Counter base value (Total): " & TimeSpan.FromSeconds(Math.Abs(total)).ToString)
             WriteDebug("")
 
@@ -569,7 +570,7 @@ Public Class GprsOnline
                 End If
 
             Catch ex As Exception
-
+                WriteWarning("Session data is incomplete: " & ex.Message)
             Finally
                 NetEvents.Close()
             End Try
@@ -657,12 +658,12 @@ Public Class GprsOnline
         Private Sub cleanup()
 
             Try
-                ' Preferences are put back only when -Today or -Information changed them in
+                ' Each preference is put back only when -Today or -Information changed it in
                 ' BeginProcessing.
                 If Today.IsPresent Or Information.IsPresent Then
                     setting = Me.SessionState.PSVariable
-                    setting.Set("VerbosePreference", vbPref)
-                    setting.Set("DebugPreference", dbPref)
+                    If Today.IsPresent Then setting.Set("VerbosePreference", vbPref)
+                    If Information.IsPresent Then setting.Set("DebugPreference", dbPref)
                 End If
             Catch ex As Exception
                 WriteObject("Error 503 setting ActionPreference: " & ex.Message)

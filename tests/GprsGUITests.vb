@@ -40,6 +40,15 @@ Public Class GprsGUITests
 
     <Fact>
     Public Sub TimeListsTodaysSessionsAndTheirTotal()
+        ' A System log with no entries yet opens the window and lists nothing.
+        EventLog.CreateEventSource("RemoteAccess", "System")
+        WithForm(
+            Sub(form)
+                form.TodayRadioButton.Checked = True
+                form.RunButton.PerformClick()
+                Assert.Equal(0, form.ListView1.Items.Count)
+            End Sub)
+
         MakeSession(2)
         MakeSession(1)
         WithForm(

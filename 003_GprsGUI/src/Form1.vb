@@ -211,7 +211,7 @@ Public Class Form1
                 Me.DatePicker.MinDate = myLogEntryCollection(0).TimeWritten.Date
                 minDate = myLogEntryCollection(0).TimeWritten
             Else
-                Me.DatePicker.MinDate = minDate
+                Me.DatePicker.MinDate = minDate.Date
             End If
 
             Me.DatePicker.MaxDate = Now
@@ -257,7 +257,8 @@ Public Class Form1
         Me.Label2.ForeColor = My.Settings.colour
         Me.TopMostCheckBox.Checked = My.Settings.Top
         Me.VbCheckBox.Checked = My.Settings.vb
-        firstRecord = myLogEntryCollection(0).TimeWritten
+        ' minDate is the first entry's time, or now when the log is empty.
+        firstRecord = minDate
         cMenu(1) = firstRecord.ToShortDateString.Trim
         ToolTip1.SetToolTip(Me.Label3, "Range: " & firstRecord.ToLongDateString & " - Today")
         ToolTip1.SetToolTip(Me.MonthlyRadioButton, dtac.ToLongDateString)
@@ -385,13 +386,13 @@ Public Class Form1
             If Line.Contains(searchTag) Then
                 Try
                     ' Only the text after the first colon is used, which fits an IPv4 address.
-                    ' Lines whose text does not parse or resolve are skipped.
+                    ' Lines whose text does not parse or resolve, and addresses that resolve to
+                    ' this computer's name, are skipped.
                     Dim tagArray() As String = Line.Split(New Char() {":"c})
                     Dim stringIP As String = tagArray(1).Trim.Replace("(Preferred)", "")
                     Dim address As IPAddress = IPAddress.Parse(stringIP)
                     Dim de As IPHostEntry = Dns.GetHostEntry(address)
-                    If de.ToString.ToLower.Equals(Me.myComputer.ToLower) Then Continue Do
-                    IP = address.ToString
+                    If Not de.HostName.ToLower.Equals(Me.myComputer.ToLower) Then IP = address.ToString
                 Catch ex As Exception
                 End Try
             End If
@@ -631,7 +632,7 @@ Public Class Form1
         myLogEntryCollection = myLog.Entries
         ' MyCount must be renewed along with the entries, because runScript loops on it.
         MyCount = myLogEntryCollection.Count
-        firstRecord = myLogEntryCollection(0).TimeWritten
+        If MyCount > 0 Then firstRecord = myLogEntryCollection(0).TimeWritten
         cMenu(1) = firstRecord.ToShortDateString
         ToolTip1.SetToolTip(Me.Label3, "Range: " & firstRecord.ToLongDateString & " - Today")
         runScript()
@@ -1094,6 +1095,8 @@ Public Class Form1
                     End If
                 Next
             Catch ex As Exception
+                Me.Label4.ForeColor = Color.Red
+                Me.Label4.Text = "Error 758: " & ex.Message
             End Try
 
             If Not Me.Label2.Text.StartsWith("Total") Then

@@ -1,5 +1,7 @@
 ' 004_NetMonitor: the service as mono-service starts and stops it, and its installers as
 ' installutil runs them, with the sc.exe stand-in on PATH.
+Imports System.Net.NetworkInformation
+
 Public Class NetMonitorTests
 
     Public Sub New()
@@ -33,7 +35,10 @@ Public Class NetMonitorTests
         Dim session = Assert.Single(entries)
         Assert.Equal(300L, session.InstanceId)
         Assert.Equal("Network", session.Source)
-        Assert.Matches("^Session from: .+ \(Adapter: .+\)\. Download = \d+\.\d{3} Mb, Upload = \d+\.\d{3} Mb\.$", session.Message)
+        Dim figures As Match = Regex.Match(session.Message, "^Session from: .+ \(Adapter: (?<card>.+)\)\. Download = \d+\.\d{3} Mb, Upload = \d+\.\d{3} Mb\.$")
+        Assert.True(figures.Success, session.Message)
+        ' The adapter measured is one that is up, not the loopback.
+        Assert.Contains(NetworkInterface.GetAllNetworkInterfaces(), Function(card) card.Description = figures.Groups("card").Value AndAlso card.OperationalStatus = OperationalStatus.Up AndAlso card.NetworkInterfaceType <> NetworkInterfaceType.Loopback)
     End Sub
 
     <Fact>

@@ -49,19 +49,21 @@ Imports System.Configuration.Install
             Service = New System.ServiceProcess.ServiceController("NetMonitor")
             Service.Start()
         Catch ex As Exception
+            Console.WriteLine("NetMonitor was installed but not started: " & ex.Message)
         End Try
     End Sub
 
     Protected Sub BeforeUninstalleventhandler(ByVal sender As Object, ByVal e As System.Configuration.Install.InstallEventArgs) Handles Me.BeforeUninstall
         Try
-            Dim MyService As New System.ServiceProcess.ServiceController("NetMonitor")
-            ' Stop is called only when the service is running. The wait is capped at 30 seconds,
-            ' and a timeout is swallowed so uninstall continues.
-            If Not MyService.Status.Equals(System.ServiceProcess.ServiceControllerStatus.Stopped) Then
-                MyService.Stop()
-                MyService.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, New TimeSpan(0, 0, 30))
-                MyService.Close()
-            End If
+            Using MyService As New System.ServiceProcess.ServiceController("NetMonitor")
+                ' Stop is called only when the service is running. The wait is capped at 30
+                ' seconds, and a timeout is swallowed so uninstall continues. Using closes the
+                ' controller on every path.
+                If Not MyService.Status.Equals(System.ServiceProcess.ServiceControllerStatus.Stopped) Then
+                    MyService.Stop()
+                    MyService.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, New TimeSpan(0, 0, 30))
+                End If
+            End Using
         Catch ex As Exception
         End Try
     End Sub

@@ -153,12 +153,14 @@ Public Class NetMonitor
                 ipv4Stats = nic.GetIPv4Statistics
 
                 ' DateDiff counts minute boundaries crossed, so the summary fires once more than
-                ' 60 have passed. checkConnected then resets the byte baselines for the next hour.
+                ' 60 have passed. checkConnected then resets the byte baselines for the next hour,
+                ' and the next entry names the time of that reset as its start.
                 diff = DateDiff(DateInterval.Minute, startTime, Now)
                 If diff > 60 Then
                     EventLog.WriteEntry("Network", logmsg & " (Hourly summary)", EventLogEntryType.Information, 300, 20)
                     EventLog.Close()
                     checkConnected()
+                    timerTag = System.DateTime.Now.ToString("G")
                     startTime = Now()
                 End If
             Catch ex As SocketException When logged = False
@@ -185,9 +187,9 @@ Public Class NetMonitor
 
     Private Function checkConnected() As Boolean
         Try
-            ' info is never assigned, so its Interface is 0 and this takes the first adapter
-            ' listed. With no adapters the exception returns False.
-            nic = NetworkInterface.GetAllNetworkInterfaces(info.Interface)
+            ' The first adapter listed that is up and not the loopback. With no such adapter the
+            ' exception returns False.
+            nic = NetworkInterface.GetAllNetworkInterfaces().First(Function(card) card.OperationalStatus = OperationalStatus.Up AndAlso card.NetworkInterfaceType <> NetworkInterfaceType.Loopback)
             ipv4Stats = nic.GetIPv4Statistics
             startDownloaded = ipv4Stats.BytesReceived
             startUploaded = ipv4Stats.BytesSent

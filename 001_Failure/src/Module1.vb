@@ -79,7 +79,7 @@ Module Module1
 
         Dim serviceRef As String = "BATTERY"
         Dim failCount As String = "0"
-        Dim computerRef As String = "Computer: " & GetUserName(WTS_INFO_CLASS.WTSDomainName)
+        Dim computerRef As String = "Computer: " & My.Computer.Name
         Dim userRef As String = "   User: " & GetUserName(WTS_INFO_CLASS.WTSUserName)
         Dim userComp As String = computerRef & userRef
 

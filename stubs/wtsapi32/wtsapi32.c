@@ -8,7 +8,6 @@
 #include <pwd.h>
 
 #define WTS_USER_NAME 5
-#define WTS_DOMAIN_NAME 7
 #define IDOK 1
 
 int WTSSendMessage(void *server, int sessionId, const char *title, unsigned titleLength,
@@ -35,8 +34,6 @@ int WTSQuerySessionInformation(void *server, int sessionId, int infoClass, char 
         struct passwd *pw = getpwuid(getuid());
         if (pw)
             snprintf(name, sizeof name, "%s", pw->pw_name);
-    } else if (infoClass == WTS_DOMAIN_NAME) {
-        gethostname(name, sizeof name - 1);
     } else {
         *buffer = NULL;
         *bytesReturned = 0;

@@ -84,7 +84,7 @@ Module Module1
         Dim userComp As String = computerRef & userRef
 
         ' get date
-        Dim dateRef As String = Format(Now, "dd/MM/yyyy").ToString
+        Dim dateRef As String = Format(Now, "dd/MM/yyyy")
         Dim dayRef As String = " (" & Now.DayOfWeek.ToString & ")"
         ' PadLeft(45) puts spaces before userComp until it is 45 characters long. A 30-character
         ' userComp gets 15 spaces.
@@ -99,7 +99,6 @@ Module Module1
 
             serviceRef = pargs(1)
             message = "The " & serviceRef & " Service has failed."
-            Dim refData As String = pargs(2)
             ' The third argument is expected as "/fail=N", possibly with percent signs. For
             ' example, "/FAIL=%3%" is lowercased and split to "%3%", and the Replace below turns
             ' it into "Count = 3 time(s)". If this argument is absent, the exception is swallowed
@@ -115,11 +114,8 @@ Module Module1
 
         message = message & vbNewLine & dateTimeStamp
 
-        Dim rdpCompUser As String = ""
-
 
         Dim title As String
-        Dim styleChoice As Integer = 0
         title = serviceRef & " Service "
         Dim RDPsessionID As Integer = 0
 
@@ -143,12 +139,7 @@ Module Module1
 
         ResponseStyle = 0
 
-        Dim sessionID As Integer = RDPsessionID
         Dim lpServer As IntPtr = System.IntPtr.Zero
-
-        Dim styleIcon As UInteger
-
-        styleIcon = iconType
 
         retValue = False
         messageStringLength = 0
@@ -173,10 +164,10 @@ Module Module1
 
             ' With bWait True this call blocks until the user clicks OK or timer (10 seconds) runs
             ' out. The style combines 0 (OK button) with 64 (information icon).
-            retValue = WTSSendMessage(lpServer, sessionID, _
+            retValue = WTSSendMessage(lpServer, RDPsessionID, _
                                     title, titleStringLength, message _
                                     , messageStringLength, _
-                                    ResponseStyle Or styleIcon, _
+                                    ResponseStyle Or iconType, _
                                     timer, pResp, True)
 
             ' This is meaningful only because the declaration sets SetLastError, and only when
@@ -196,7 +187,7 @@ Module Module1
         Dim number As UInt32 = 0
         Dim ActiveSessionId As Integer = WTSGetActiveConsoleSessionId()
         Dim resultName As String = "<Unknown>"
-        Dim temp As String = "\w[-a-z0-9_.]$"
+        Dim namePattern As String = "\w[-a-z0-9_.]$"
 
         Try
             WTSQuerySessionInformation(IntPtr.Zero, _
@@ -206,17 +197,17 @@ Module Module1
 
             ' string info. returned as a STRING in .NET2 (unicode?)
 
-            If True = Regex.IsMatch(Marshal.PtrToStringAnsi(SessionInfoPtr), temp, RegexOptions.IgnoreCase) Then
+            If True = Regex.IsMatch(Marshal.PtrToStringAnsi(SessionInfoPtr), namePattern, RegexOptions.IgnoreCase) Then
                 resultName = Marshal.PtrToStringAnsi(SessionInfoPtr)
                 Exit Try
             End If
 
-            If True = Regex.IsMatch(Marshal.PtrToStringUni(SessionInfoPtr), temp, RegexOptions.IgnoreCase) Then
+            If True = Regex.IsMatch(Marshal.PtrToStringUni(SessionInfoPtr), namePattern, RegexOptions.IgnoreCase) Then
                 resultName = Marshal.PtrToStringUni(SessionInfoPtr)
                 Exit Try
             End If
 
-            If True = Regex.IsMatch(Marshal.PtrToStringBSTR(SessionInfoPtr), temp, RegexOptions.IgnoreCase) Then
+            If True = Regex.IsMatch(Marshal.PtrToStringBSTR(SessionInfoPtr), namePattern, RegexOptions.IgnoreCase) Then
                 resultName = Marshal.PtrToStringBSTR(SessionInfoPtr)
                 Exit Try
             End If

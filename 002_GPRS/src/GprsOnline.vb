@@ -166,8 +166,7 @@ Public Class GprsOnline
             Dim sTime As String
             Dim sHost As String
             Dim sUser As String
-            Dim oNow As Date
-            Dim sDate As String
+            Dim sCommand As String
             Dim sAppName As String
             Dim sAppVers As String
             Dim parsedDate As Date
@@ -191,11 +190,9 @@ Public Class GprsOnline
                 WriteObject("Error setting ActionPreference: " & ex.Message)
             End Try
 
-            sDate = MyInvocation.MyCommand.ToString()
-            oNow = Date.Now
+            sCommand = MyInvocation.MyCommand.ToString()
 
-            ' A date subtracted from itself, so total always starts at zero seconds.
-            total = DateDiff(DateInterval.Second, oNow, oNow)
+            total = 0
             sTime = System.Environment.GetEnvironmentVariable("DTAC", EnvironmentVariableTarget.User)
             sHost = My.Computer.Name
             sUser = Environment.UserName
@@ -206,7 +203,7 @@ Public Class GprsOnline
 
             ' If both the -Start and -Monthly switches are used, assume ambiguity and exit
             If _start IsNot Nothing AndAlso _monthly IsNot Nothing Then
-                WriteWarning("[" & sDate & "] Invalid input: -Monthly and -Start cannot be used together")
+                WriteWarning("[" & sCommand & "] Invalid input: -Monthly and -Start cannot be used together")
                 Try
                     System.Media.SystemSounds.Hand.Play()
                 Catch Ex As Exception
@@ -233,7 +230,7 @@ Public Class GprsOnline
 
                 End If
                 If ShouldProcess("GPRS Environment Variable", "Delete") Then
-                    WriteWarning("[" & sDate & "] Deleting default GPRS (Monthly) search date.")
+                    WriteWarning("[" & sCommand & "] Deleting default GPRS (Monthly) search date.")
                     ' Setting the user variable to an empty string removes it. Unless a date is
                     ' also given, the run then stops with "No valid start date".
                     Environment.SetEnvironmentVariable("DTAC", "", EnvironmentVariableTarget.User)
@@ -272,7 +269,7 @@ Public Class GprsOnline
                 End If
                 _start = _monthly.ToString
                 If ShouldProcess("GPRS Environment variable", "New search date: " & _start) Then
-                    WriteWarning("[" & sDate & "] Creating new default GPRS (Monthly) search date.")
+                    WriteWarning("[" & sCommand & "] Creating new default GPRS (Monthly) search date.")
                     WriteObject("Creating default GPRS (Monthly) search date for: " & _monthly)
                     ' The time part is removed only when it is written as "00:00:00". Other
                     ' formats are stored with their time, and TryParse still reads them later.
@@ -314,8 +311,8 @@ Public Class GprsOnline
                     If _strAdjust IsNot Nothing Then
                         ' Hours take 1 to 3 digits, minutes and seconds 1 to 2, separated by any
                         ' non-digits. Example: "2h30m15s" gives 9015 extra seconds.
-                        Dim myDate As New Regex("^(\d{1,3})\D+(\d{1,2})\D+(\d{1,2})\D*?$", RegexOptions.None)
-                        Dim myMatch As Match = myDate.Match(_strAdjust)
+                        Dim adjustPattern As New Regex("^(\d{1,3})\D+(\d{1,2})\D+(\d{1,2})\D*?$", RegexOptions.None)
+                        Dim myMatch As Match = adjustPattern.Match(_strAdjust)
                         If myMatch.Success Then
                             ' PlusMinus holds the whole matched text, so only a trailing "-" (for
                             ' example "1h0m0s-") makes EndsWith("-") in EndProcessing deduct the
@@ -338,7 +335,7 @@ Public Class GprsOnline
                     End Try
                     skip = True
                     cleanup()
-                    WriteWarning("[" & sDate & "] No valid start date available. Please resubmit.")
+                    WriteWarning("[" & sCommand & "] No valid start date available. Please resubmit.")
                     Exit Sub
                 End If
 
@@ -391,11 +388,11 @@ Public Class GprsOnline
             Try
                 ' MonitorStatus uses the same numbers 1 to 7 as the service controller's status
                 ' values, so GetName returns the matching state name.
-                Dim MonitorStatus As String = System.Enum.GetName(Status, objSvcHandle.Status)
-                If MonitorStatus.Equals("") Then
+                Dim serviceStatus As String = System.Enum.GetName(Status, objSvcHandle.Status)
+                If serviceStatus.Equals("") Then
                     WriteVerbose("Network Monitor    - (Status unknown)")
                 Else
-                    WriteVerbose("Network Monitor    - " & System.Enum.GetName(Status, objSvcHandle.Status))
+                    WriteVerbose("Network Monitor    - " & serviceStatus)
                 End If
 
             Catch ex As InvalidOperationException
@@ -418,12 +415,12 @@ Public Class GprsOnline
             End If
 
             ' Initialise variables
-            Dim xTime As New Date
-            Dim TimeGap As New Date
+            Dim connTime As New Date
+            Dim discTime As New Date
             Dim Period As Long = 0
             Dim mDuration As String = ""
             Dim startTime As Date = _limit
-            Dim dDetectionA As New System.Diagnostics.EventLog()
+            Dim sessionLog As New System.Diagnostics.EventLog()
 
 
             ' Check on windows version and set Event logging
@@ -447,18 +444,18 @@ Public Class GprsOnline
             ' 20225/20226.
             If opName.Contains(" XP ") Then
                 usingLog = "System"
-                dDetectionA = New System.Diagnostics.EventLog("SYSTEM", ".")
+                sessionLog = New System.Diagnostics.EventLog("SYSTEM", ".")
                 connEvent = "20158"
                 discEvent = "20159"
             Else
                 usingLog = "Application"
-                dDetectionA = New System.Diagnostics.EventLog("APPLICATION", ".")
+                sessionLog = New System.Diagnostics.EventLog("APPLICATION", ".")
                 connEvent = "20225"
                 discEvent = "20226"
             End If
 
             ' Get the event log entries holding the connect and disconnect events
-            Dim hEventCollection As System.Diagnostics.EventLogEntryCollection = dDetectionA.Entries
+            Dim hEventCollection As System.Diagnostics.EventLogEntryCollection = sessionLog.Entries
             Dim hTotal As Integer = hEventCollection.Count
             Dim sPrevious As String = "BLANK"
 
@@ -486,11 +483,11 @@ Public Class GprsOnline
                         ' measure against.
                         If sPrevious = "BLANK" Then Continue For
 
-                        xTime = hEntry.TimeWritten
+                        connTime = hEntry.TimeWritten
                         mySource = hEntry.Source
                         Try
                             ' Get the difference in seconds between current event and previous entry
-                            Period = DateDiff(DateInterval.Second, TimeGap, xTime)
+                            Period = DateDiff(DateInterval.Second, discTime, connTime)
 
                             ' Add length of time to total for each iteration - use for checks etc
                             total = total + Period
@@ -510,13 +507,13 @@ Public Class GprsOnline
                         WriteVerbose("   Connect at: " & Format(hEntry.TimeWritten, "G") & ".")
 
                     Case discEvent
-                        TimeGap = hEntry.TimeWritten
+                        discTime = hEntry.TimeWritten
                         sPrevious = Format(hEntry.TimeWritten, "G")
                 End Select
             Next
 
             ' Release the collection and close current session
-            dDetectionA.Close()
+            sessionLog.Close()
 
             Dim NetEvents As New System.Diagnostics.EventLog()
             Try
@@ -560,8 +557,8 @@ Public Class GprsOnline
                             If mMatch.Success Then
 
                                 ' Calculate total downloads and uploads during online time
-                                downloads = Convert.ToDouble(downloads) + CDbl(mMatch.Groups("Down").Value)
-                                uploads = Convert.ToDouble(uploads) + CDbl(mMatch.Groups("Up").Value)
+                                downloads = downloads + CDbl(mMatch.Groups("Down").Value)
+                                uploads = uploads + CDbl(mMatch.Groups("Up").Value)
                             End If
                         End If
                     Next
@@ -612,35 +609,35 @@ Public Class GprsOnline
             WriteVerbose("Using local event source - " & usingLog & " Event Log [" & mySource & "]")
 
             WriteVerbose("Session data: Download = " & outDown & ", Upload = " & outUp & strDevice)
-            Dim tempStr As String
+            Dim totalInterval As String
 
             ' Correct the total online usage value- if strAdjust parameter was not used (default)
             If extraSeconds = 0 Then
-                tempStr = Interval(Math.Abs(total))
+                totalInterval = Interval(Math.Abs(total))
                 ' Interval pads its output for column display; three spaces become one for this
                 ' inline sentence.
-                tempStr = tempStr.Replace("   ", " ")
-                WriteObject("Total online usage " & _tag & _convert & " is " & tempStr.TrimStart() & " (" & Decimal.Round(downloads + uploads) & " Mb).")
+                totalInterval = totalInterval.Replace("   ", " ")
+                WriteObject("Total online usage " & _tag & _convert & " is " & totalInterval.TrimStart() & " (" & Decimal.Round(downloads + uploads) & " Mb).")
 
             Else
-                Dim sigIntervalA As String = Interval(extraSeconds)
-                sigIntervalA = sigIntervalA.Replace("   ", " ")
+                Dim adjustInterval As String = Interval(extraSeconds)
+                adjustInterval = adjustInterval.Replace("   ", " ")
                 If PlusMinus.EndsWith("-") Then
                     ' Deduct the adjustment from the system consumption
                     If Math.Abs(total) > extraSeconds Then
-                        Dim sigIntervalB As String = Interval(Math.Abs(total) - extraSeconds)
-                        sigIntervalB = sigIntervalB.Replace("   ", " ")
-                        WriteObject("Total online usage " & _tag & _convert & " is " & sigIntervalB.TrimStart() & " (" & Decimal.Round(downloads + uploads) & " Mb).")
-                        WriteObject("(excluding " & (sigIntervalA.TrimStart()) & " adjustment time)")
+                        Dim lessInterval As String = Interval(Math.Abs(total) - extraSeconds)
+                        lessInterval = lessInterval.Replace("   ", " ")
+                        WriteObject("Total online usage " & _tag & _convert & " is " & lessInterval.TrimStart() & " (" & Decimal.Round(downloads + uploads) & " Mb).")
+                        WriteObject("(excluding " & (adjustInterval.TrimStart()) & " adjustment time)")
                     Else
                         WriteWarning("Adjustment exceeds total usage. Please enter a lower value.")
                     End If
                 Else
                     ' Add excess time from user input to system consumption 
-                    Dim sigIntervalC As String = Interval(extraSeconds + Math.Abs(total))
-                    sigIntervalC = sigIntervalC.Replace("   ", " ")
-                    WriteObject("Total online usage " & _tag & _convert & " is " & sigIntervalC.TrimStart() & " (" & Decimal.Round(downloads + uploads) & " Mb).")
-                    WriteObject("(including additional " & (sigIntervalA.TrimStart()) & " adjustment time)")
+                    Dim plusInterval As String = Interval(extraSeconds + Math.Abs(total))
+                    plusInterval = plusInterval.Replace("   ", " ")
+                    WriteObject("Total online usage " & _tag & _convert & " is " & plusInterval.TrimStart() & " (" & Decimal.Round(downloads + uploads) & " Mb).")
+                    WriteObject("(including additional " & (adjustInterval.TrimStart()) & " adjustment time)")
                 End If
             End If
 

@@ -18,7 +18,7 @@ Public Class Form1
     Private sortDifference As Long
     Private sortColumn As Integer = -1
 
-    Dim strFinish As Date = Now
+    Dim searchStart As Date = Now
     Dim total As Long
     Dim logonSession As Long = 0
     Dim currentSession As Date
@@ -55,7 +55,7 @@ Public Class Form1
     Dim adjuster As String
     Dim account As Integer = 0
     Dim sessions As Integer = 0
-    Private CI As New System.Windows.Forms.TextBox
+    Private refreshTrigger As New System.Windows.Forms.TextBox
     Private imageListSmall As New ImageList
 
     Dim newTime As Long = 0
@@ -97,9 +97,9 @@ Public Class Form1
         Me.Icon = My.Resources.shell32_95
 
         Try
-            Dim simQuery = New WMI.SelectQuery("Win32_OperatingSystem")
-            Dim searchProcedure As New WMI.ManagementObjectSearcher(simQuery)
-            For Each item As WMI.ManagementObject In searchProcedure.Get()
+            Dim query = New WMI.SelectQuery("Win32_OperatingSystem")
+            Dim searcher As New WMI.ManagementObjectSearcher(query)
+            For Each item As WMI.ManagementObject In searcher.Get()
                 opName = item("Caption").ToString()
             Next
         Catch ex As Exception
@@ -182,11 +182,11 @@ Public Class Form1
         'Set truncated label messages as footer
         Me.Label2.Text = ""
         ' 21 plus the first four columns; the hidden fifth column has width 0.
-        Dim Width As Integer = 21
+        Dim listWidth As Integer = 21
         For index As Integer = 0 To 3
-            Width += Me.ListView1.Columns(index).Width
+            listWidth += Me.ListView1.Columns(index).Width
         Next
-        Me.ListView1.Width = Width
+        Me.ListView1.Width = listWidth
 
         'Displaying ListView sort arrows
         Dim imageSortUp As Icon = My.Resources.sortUp
@@ -369,17 +369,17 @@ Public Class Form1
     ''' </summary>
     Private Function GetIP() As String
         Dim IP As String = "N/A"
-        Dim pingProcess As New Process()
-        Dim pi As New System.Diagnostics.ProcessStartInfo("ipconfig.exe")
-        pi.UseShellExecute = False
-        pi.RedirectStandardOutput = True
-        pi.RedirectStandardError = True
-        pi.CreateNoWindow = True
-        pi.Arguments = "/ALL"
+        Dim ipconfigProcess As New Process()
+        Dim startInfo As New System.Diagnostics.ProcessStartInfo("ipconfig.exe")
+        startInfo.UseShellExecute = False
+        startInfo.RedirectStandardOutput = True
+        startInfo.RedirectStandardError = True
+        startInfo.CreateNoWindow = True
+        startInfo.Arguments = "/ALL"
 
-        pingProcess.StartInfo = pi
-        pingProcess.Start()
-        Dim myStreamReader As System.IO.StreamReader = pingProcess.StandardOutput
+        ipconfigProcess.StartInfo = startInfo
+        ipconfigProcess.Start()
+        Dim myStreamReader As System.IO.StreamReader = ipconfigProcess.StandardOutput
         Dim Line As String = myStreamReader.ReadLine()
 
         Do
@@ -400,7 +400,7 @@ Public Class Form1
         Loop Until Line Is Nothing
 
         myStreamReader.Close()
-        pingProcess.Close()
+        ipconfigProcess.Close()
         Return IP
 
     End Function
@@ -496,8 +496,8 @@ Public Class Form1
             End If
             Me.Label1.ForeColor = Color.Blue
             Me.Label1.Text = msg
-            ' strFinish is the lower time bound for both the session scan and the traffic scan.
-            strFinish = DatePicker.Value
+            ' searchStart is the lower time bound for both the session scan and the traffic scan.
+            searchStart = DatePicker.Value
         Catch ex As Exception
             Me.Label1.Text = "Error 304: " & ex.Message
         End Try
@@ -512,7 +512,7 @@ Public Class Form1
             If Me.TodayRadioButton.Checked Then
                 Me.DatesGroupBox.Text = "Select Date"
                 ' Assigning the long date string sets the picker to midnight today. ValueChanged
-                ' then makes strFinish that midnight, so the search covers the whole day.
+                ' then makes searchStart that midnight, so the search covers the whole day.
                 Me.DatePicker.Value = Now.ToLongDateString
                 Label1.Text = "Start search for today " & Now.ToLongDateString
                 Me.DatePicker.Enabled = False
@@ -585,12 +585,12 @@ Public Class Form1
 
     Private Sub ContextMenuStrip1_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip1.Opening
         Me.ContextMenuStrip1.Items.Clear()
-        Dim Dtab As Image = My.Resources.build
-        Dim Tabdel As Image = My.Resources.date_and_time
-        Dim Font As Image = My.Resources.calendar
-        Dim Credit As Image = My.Resources.credit_card
+        Dim versionImage As Image = My.Resources.build
+        Dim searchImage As Image = My.Resources.date_and_time
+        Dim simImage As Image = My.Resources.calendar
+        Dim creditImage As Image = My.Resources.credit_card
 
-        Dim imgDownload As Image = My.Resources.folder_download.ToBitmap
+        Dim downloadImage As Image = My.Resources.folder_download.ToBitmap
 
         Dim title() As String = {"GPRS Version:", "Records from:", "Search Date:", "Adjustment:", "Status:", _
                                  "IP Address:", "SIM Date:", "SIM Expires:", "Number Days:", "Account Term:", "Sessions:", "Downloads:", "Uploads:"}
@@ -598,8 +598,8 @@ Public Class Form1
         ' Account Term cMenu(10) and Sessions cMenu(9).
         Dim value() As String = {cMenu(0), cMenu(1), cMenu(2), cMenu(3), cMenu(4), cMenu(5), cMenu(7), _
                                 cMenu(6), cMenu(8), cMenu(10), cMenu(9), cMenu(11), cMenu(12)}
-        Dim images() As Image = {Dtab, Nothing, Tabdel, Nothing, Nothing, Nothing, Font, _
-                                Nothing, Nothing, Credit, Nothing, imgDownload, Nothing}
+        Dim images() As Image = {versionImage, Nothing, searchImage, Nothing, Nothing, Nothing, simImage, _
+                                Nothing, Nothing, creditImage, Nothing, downloadImage, Nothing}
 
         Dim index As Integer = 0
         Do While index <= 12
@@ -692,7 +692,7 @@ Public Class Form1
 
         Try
             ' Any failure to resolve this host name counts as offline.
-            Dim simpleEntry As IPHostEntry = Dns.GetHostEntry("www.yahoo.com")
+            Dns.GetHostEntry("www.yahoo.com")
             isOnline = True
         Catch ex As Exception
             isOnline = False
@@ -700,13 +700,13 @@ Public Class Form1
 
         If isOnline Then
             If cMenu(5).Equals("Offline") Then
-                ' Routes a refresh through CI's TextChanged event. The handler is attached, the
-                ' text change fires it once, and it is detached before the text is cleared so the
-                ' clearing does not fire it again.
-                AddHandler CI.TextChanged, AddressOf ToolStripMenuItem3_Click
-                CI.Text = "Nothing"
-                RemoveHandler CI.TextChanged, AddressOf ToolStripMenuItem3_Click
-                CI.Text = ""
+                ' Routes a refresh through refreshTrigger's TextChanged event. The handler is
+                ' attached, the text change fires it once, and it is detached before the text is
+                ' cleared so the clearing does not fire it again.
+                AddHandler refreshTrigger.TextChanged, AddressOf ToolStripMenuItem3_Click
+                refreshTrigger.Text = "Nothing"
+                RemoveHandler refreshTrigger.TextChanged, AddressOf ToolStripMenuItem3_Click
+                refreshTrigger.Text = ""
             End If
             My.Application.DoEvents()
             Try
@@ -734,10 +734,10 @@ Public Class Form1
             RemoveHandler ListView1.ColumnClick, AddressOf ColumnClick
 
         Else
-            AddHandler CI.TextChanged, AddressOf ToolStripMenuItem3_Click
-            CI.Text = "Nothing"
-            RemoveHandler CI.TextChanged, AddressOf ToolStripMenuItem3_Click
-            CI.Text = ""
+            AddHandler refreshTrigger.TextChanged, AddressOf ToolStripMenuItem3_Click
+            refreshTrigger.Text = "Nothing"
+            RemoveHandler refreshTrigger.TextChanged, AddressOf ToolStripMenuItem3_Click
+            refreshTrigger.Text = ""
             Try
                 If ListView1.Items.Count > 0 Then
                     If ListView1.Items(0).SubItems(2).Text.Equals("(Online)") Then
@@ -795,7 +795,7 @@ Public Class Form1
             If ServiceStatus.Equals("") Then
                 ToolTip1.SetToolTip(Me.dataButton, "Network Monitor: (Status unknown)")
             Else
-                ToolTip1.SetToolTip(Me.dataButton, "Network Monitor: " & [Enum].GetName(Status, objSvcHandle.Status))
+                ToolTip1.SetToolTip(Me.dataButton, "Network Monitor: " & ServiceStatus)
             End If
         Catch ex As InvalidOperationException
             ToolTip1.SetToolTip(Me.dataButton, "Network Monitor: Not installed")
@@ -813,7 +813,7 @@ Public Class Form1
         End Try
 
         sessions = 0
-        cMenu(2) = strFinish.ToShortDateString
+        cMenu(2) = searchStart.ToShortDateString
         discDate = "ONLINE"
 
         total = 0
@@ -835,7 +835,7 @@ Public Class Form1
             Dim myLogEntry As EventLogEntry = myLogEntryCollection(index)
             ' Stops at the first entry written before the search start. This relies on the log
             ' being in time order.
-            If myLogEntry.TimeWritten < strFinish Then
+            If myLogEntry.TimeWritten < searchStart Then
                 Exit For
             End If
             Dim eventID As Long = myLogEntry.InstanceId
@@ -919,7 +919,7 @@ Public Class Form1
 
         ' The session list is filled only with Show Details or Today; otherwise only the total is
         ' shown. Sorting is cleared first so rows stay newest first.
-        If CBool(Me.VbCheckBox.Checked Or TodayRadioButton.Checked) Then
+        If Me.VbCheckBox.Checked Or TodayRadioButton.Checked Then
             Me.ListView1.Sorting = SortOrder.None
             Me.ListView1.Items.Clear()
             Me.ListView1.BeginUpdate()
@@ -951,23 +951,20 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' value is the adjustment in seconds and value2 the total. The adjustment is added unless
-    ''' My.Settings.Minus is set.
+    ''' The adjustment, in seconds, is added to the total unless My.Settings.Minus is set.
     ''' </summary>
-    Private Sub displayMessage(ByVal value As Long, ByVal value2 As Long)
+    Private Sub displayMessage(ByVal adjustment As Long, ByVal usage As Long)
         Dim totalInterval As String = String.Empty
         Dim periodInterval As String = String.Empty
-        Dim arg1 As Object = value2
-        Dim arg2 As Object = value
         Dim totalSeconds As Long
 
-        If arg2 > 0 Then
-            periodInterval = Me.Interval(arg2)
+        If adjustment > 0 Then
+            periodInterval = Me.Interval(adjustment)
             If My.Settings.Minus Then
                 ' Subtraction needs the total to exceed the adjustment. Example: 7200 s total
                 ' minus 1800 s gives 5400 s, shown as 01:30:00 hours.
-                If Math.Abs(arg1) > arg2 Then
-                    totalSeconds = Math.Abs(arg1) - arg2
+                If Math.Abs(usage) > adjustment Then
+                    totalSeconds = Math.Abs(usage) - adjustment
                     totalInterval = Me.Interval(totalSeconds)
                     Label1.Text = "Total online usage " & insertTag _
                     & DatePicker.Value.ToLongDateString _
@@ -978,7 +975,7 @@ Public Class Form1
                 End If
 
             Else
-                totalSeconds = arg2 + Math.Abs(arg1)
+                totalSeconds = adjustment + Math.Abs(usage)
                 totalInterval = Me.Interval(totalSeconds)
                 Label1.Text = "Total online usage " & insertTag _
                         & DatePicker.Value.ToLongDateString _
@@ -987,10 +984,9 @@ Public Class Form1
 
             End If
         Else
-            Dim totalString As String = Me.Interval(Math.Abs(arg1))
             Label1.Text = "Total online usage " & insertTag _
                     & DatePicker.Value.ToLongDateString _
-                    & " is " & Me.Interval(Math.Abs(arg1))
+                    & " is " & Me.Interval(Math.Abs(usage))
         End If
 
 
@@ -1016,7 +1012,7 @@ Public Class Form1
             Dim r As New RegEx("^-?(\d{1,3})\D+(\d{1,2})\D+(\d{1,2})\D*?$", RegexOptions.None)
             Dim m As Match = r.Match(input)
             If r.IsMatch(input) Then
-                Dim hour As String = m.Result("$0")
+                Dim matchText As String = m.Result("$0")
                 Dim h As Integer = CInt(m.Result("$1"))
                 Dim min As Integer = CInt(m.Result("$2"))
                 Dim s As Integer = CInt(m.Result("$3"))
@@ -1028,7 +1024,7 @@ Public Class Form1
 
                 Dim time As String = Me.Interval(extraSeconds)
                 Me.Label2.ForeColor = Color.Blue
-                If hour.StartsWith("-") Then
+                If matchText.StartsWith("-") Then
                     My.Settings.Minus = True
                     Me.Label2.Text = "Subtracting " & time & " from total."
                     cMenu(3) = "-" & time
@@ -1068,7 +1064,7 @@ Public Class Form1
 
                 For index As Integer = ieCount - 1 To 0 Step -1
                     Dim myLogEntry As EventLogEntry = ieLogEntryCollection(index)
-                    If myLogEntry.TimeWritten < strFinish Then
+                    If myLogEntry.TimeWritten < searchStart Then
                         Exit For
                     End If
                     Dim card As String = ComboBox1.Text.Trim

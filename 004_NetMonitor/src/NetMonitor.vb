@@ -25,7 +25,7 @@ Public Class NetMonitor
     Private stopped As Boolean = False
     Private startTime As Date = Now()
     Private diff As Long
-    Private t1 As Thread
+    Private probeThread As Thread
 
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
@@ -69,9 +69,9 @@ Public Class NetMonitor
     ''' </summary>
     Protected Overrides Sub OnStart(ByVal args() As String)
         checkConnect = False
-        t1 = New Thread(AddressOf thisTimer_Tick)
-        t1.IsBackground = True
-        t1.Start()
+        probeThread = New Thread(AddressOf probeLoop)
+        probeThread.IsBackground = True
+        probeThread.Start()
     End Sub
 
     Protected Overrides Sub OnStop()
@@ -80,11 +80,11 @@ Public Class NetMonitor
         Try
             ' The loop is aborted first so it cannot rewrite logmsg while the last entry is being
             ' written.
-            t1.Abort()
+            probeThread.Abort()
 
             ' If the host does not resolve, a SocketException skips the closing entry. That entry
             ' is therefore only written while online.
-            Dim host As IPHostEntry = Dns.GetHostEntry("www.google.com")
+            Dns.GetHostEntry("www.google.com")
 
             EventLog.WriteEntry("Network", logmsg & " (Service stopped).", EventLogEntryType.Information, 300)
 
@@ -97,9 +97,9 @@ Public Class NetMonitor
     Protected Overrides Sub OnShutdown()
         If stopped.Equals(False) Then
             Try
-                t1.Abort()
+                probeThread.Abort()
 
-                Dim host As IPHostEntry = Dns.GetHostEntry("www.google.com")
+                Dns.GetHostEntry("www.google.com")
 
                 EventLog.WriteEntry("Network", logmsg & " (Service stopped on Shutdown).", EventLogEntryType.Information, 300)
 
@@ -136,12 +136,11 @@ Public Class NetMonitor
 
     End Sub
 
-    Private Sub thisTimer_Tick()
+    Private Sub probeLoop()
         While (True)
             Try
-                ' The result is unused. A SocketException from this lookup is what marks the
-                ' connection as down.
-                Dim host As IPHostEntry = Dns.GetHostEntry("www.google.com")
+                ' A SocketException from this lookup is what marks the connection as down.
+                Dns.GetHostEntry("www.google.com")
                 logged = False
                 ' Counters are re-baselined only after an outage or a failed attempt, which starts
                 ' a new session total.
